@@ -1,6 +1,4 @@
 ' Stand-in for the commercial signing library: certificate storages (SBCustomCertStorage, SBWinCertStorage).
-Imports SBX509
-
 Namespace SBCustomCertStorage
     Public Class TElCustomCertStorage
         Protected List As New List(Of TElX509Certificate)

@@ -1,9 +1,5 @@
 ' Stand-in for the commercial signing library: PDF documents and their signatures (SBPDF),
 ' handing the work on to PDFsharp.
-Imports PdfSharp.Fonts
-Imports PdfSharp.Pdf.Annotations
-Imports PdfSharp.Snippets.Font
-
 Namespace SBPDF
     Public Module SBPDFUnit
         ' The fonts of the signature's texts.

@@ -1,7 +1,3 @@
-Imports System.Text.RegularExpressions
-Imports PdfSharp.Pdf
-Imports PdfSharp.Pdf.IO
-
 <Collection("Cards")>
 Public Class PdfTests
     Inherits FormTest
