@@ -12,11 +12,11 @@ Namespace SBMessages
     End Enum
 
     Public Class TElMessageSigner
-        Public Const SB_MESSAGE_ERROR_NOT_LICENSED As Integer = 1
-        Public Const SB_MESSAGE_ERROR_NO_DATA As Integer = 2
-        Public Const SB_MESSAGE_ERROR_NO_SIGNER As Integer = 3
-        Public Const SB_MESSAGE_ERROR_BUFFER_TOO_SMALL As Integer = 4
-        Public Const SB_MESSAGE_ERROR_SIGNING_FAILED As Integer = 5
+        Private Const SB_MESSAGE_ERROR_NOT_LICENSED As Integer = 1
+        Private Const SB_MESSAGE_ERROR_NO_DATA As Integer = 2
+        Private Const SB_MESSAGE_ERROR_NO_SIGNER As Integer = 3
+        Private Const SB_MESSAGE_ERROR_BUFFER_TOO_SMALL As Integer = 4
+        Private Const SB_MESSAGE_ERROR_SIGNING_FAILED As Integer = 5
 
         Public Property CertStorage As SBCustomCertStorage.TElCustomCertStorage
         Public Property RecipientCerts As SBCustomCertStorage.TElCustomCertStorage
