@@ -305,7 +305,7 @@ Public Class frmMain
 
             If InStr(SystemStore.Certificates(i).SubjectName.CommonName, "Signature") Then
 
-                Infos = store.Certificates(i).Subject.ToString
+                Infos = SystemStore.Certificates(i).SubjectName.SerialNumber
                 cbSystemCerts.Items.Add(SystemStore.Certificates(i).SubjectName.CommonName)
                 If InStr(Infos, CertifSerialNum) Then
                     IndexSignataire = i
@@ -341,6 +341,10 @@ Public Class frmMain
         Dim res As Integer
 
         Dim signedMessageLen As Integer
+        If cbSystemCerts.SelectedIndex < 0 Then
+            MessageBox.Show(Msg3)
+            Exit Sub
+        End If
         Cert = SystemStore.Certificates(RelationCertListes(cbSystemCerts.SelectedIndex))
         CertStorage.Clear()
         CertStorage.Add(Cert, True)
@@ -350,6 +354,7 @@ Public Class frmMain
 
 
         Dim buf() As Byte = ReadSource()
+        If buf Is Nothing Then Exit Sub
 
         Cursor = Cursors.WaitCursor
 
@@ -361,8 +366,7 @@ Public Class frmMain
         res = _messageSigner.Sign(buf, signedMessage, signedMessageLen, False)
         If res = 0 Then
             WriteDestination(signedMessage, signedMessageLen)
-            SignOk = True
-            If (InterfaceControls) Then
+            If SignOk And InterfaceControls Then
                 MsgBox(Msg6)
             End If
         Else
@@ -405,6 +409,8 @@ Public Class frmMain
         Try
             destStream = New FileStream(tbDest.Text, FileMode.Create)
             destStream.Write(buf, 0, size)
+            destStream.Flush()
+            SignOk = True
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Signature", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Using sw As New IO.StreamWriter(My.Computer.FileSystem.GetParentPath(tbDest.Text) & "\sign.err")
@@ -414,7 +420,6 @@ Public Class frmMain
         Finally
             If Not destStream Is Nothing Then
                 destStream.Close()
-                SignOk = True
             End If
         End Try
     End Sub

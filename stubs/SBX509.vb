@@ -12,12 +12,16 @@ Namespace SBX509
 
         Public ReadOnly Property SubjectName As TElSubjectName
             Get
-                Return New TElSubjectName With {.CommonName = Certificate.GetNameInfo(X509NameType.SimpleName, False)}
+                Return New TElSubjectName With {
+                    .CommonName = Certificate.GetNameInfo(X509NameType.SimpleName, False),
+                    .SerialNumber = Certificate.SubjectName.Format(True).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).
+                        Where(Function(part) part.StartsWith("SERIALNUMBER=")).Select(Function(part) part.Substring(13)).FirstOrDefault()}
             End Get
         End Property
     End Class
 
     Public Class TElSubjectName
         Public Property CommonName As String
+        Public Property SerialNumber As String
     End Class
 End Namespace

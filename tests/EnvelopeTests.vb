@@ -25,13 +25,16 @@ Public Class EnvelopeTests
     End Sub
 
     <Fact>
-    Public Sub AMissingSourceLeavesSignErr()
+    Public Sub RefusesAMissingSourceOrNoCertificate()
         SBUtils.Licensed = True
         OpenForm(Cards.Anna, "XMLSIGN", Path.Combine(Folder, "missing.xml"))
         Form.btnSignEnv.PerformClick()
-
         Assert.False(File.Exists(Path.Combine(Folder, "signed")))
-        Assert.StartsWith("Erreur #", SignErr())
+        Assert.Contains("missing.xml", SignErr())
+
+        OpenForm("00000000000", "XMLSIGN", MakeEnvelope())
+        Form.btnSignEnv.PerformClick()
+        Assert.False(File.Exists(Path.Combine(Folder, "signed")))
     End Sub
 
     <Fact>
