@@ -335,9 +335,9 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSignEnv.Click
+    Private Sub btnSignEnv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSignEnv.Click
         souris = Cursors.WaitCursor
-        Dim _messageSigner As SBMessages.TElMessageSigner = New SBMessages.TElMessageSigner()
+        Dim messageSigner As SBMessages.TElMessageSigner = New SBMessages.TElMessageSigner()
         Dim res As Integer
 
         Dim signedMessageLen As Integer
@@ -348,9 +348,9 @@ Public Class frmMain
         Cert = SystemStore.Certificates(RelationCertListes(cbSystemCerts.SelectedIndex))
         CertStorage.Clear()
         CertStorage.Add(Cert, True)
-        _messageSigner.CertStorage = CertStorage
-        _messageSigner.RecipientCerts = CertStorage
-        _messageSigner.HashAlgorithm = SBConstants.SB_ALGORITHM_DGST_SHA1
+        messageSigner.CertStorage = CertStorage
+        messageSigner.RecipientCerts = CertStorage
+        messageSigner.HashAlgorithm = SBConstants.SB_ALGORITHM_DGST_SHA1
 
 
         Dim buf() As Byte = ReadSource()
@@ -359,11 +359,11 @@ Public Class frmMain
         Cursor = Cursors.WaitCursor
 
         Dim signedMessage() As Byte = Nothing
-        _messageSigner.SignatureType = SBMessages.TSBMessageSignatureType.mstPublicKey
+        messageSigner.SignatureType = SBMessages.TSBMessageSignatureType.mstPublicKey
 
-        _messageSigner.Sign(buf, signedMessage, signedMessageLen, False)
+        messageSigner.Sign(buf, signedMessage, signedMessageLen, False)
         signedMessage = New Byte(signedMessageLen - 1) {}
-        res = _messageSigner.Sign(buf, signedMessage, signedMessageLen, False)
+        res = messageSigner.Sign(buf, signedMessage, signedMessageLen, False)
         If res = 0 Then
             WriteDestination(signedMessage, signedMessageLen)
             If SignOk And InterfaceControls Then
