@@ -233,7 +233,7 @@ Public Class frmMain
                     sig.WidgetProps.ShowOnAllPages = False
                     sig.WidgetProps.ShowTimestamp = True
                     sig.WidgetProps.SignerCaption = "Signataire"
-                    sig.WidgetProps.SignerInfo = tbAuthor.Text.ToString
+                    sig.WidgetProps.SignerInfo = tbAuthor.Text
                     sig.WidgetProps.TimestampFontSize = 4
                     sig.WidgetProps.BackgroundStyle = TSBPDFWidgetBackgroundStyle.pbsCustom
                     sig.WidgetProps.Background.Data = My.Resources.signlogo3
